@@ -15,8 +15,9 @@ Public Class Program
         Dim contentString As String
         Dim contents() As String
         Dim stream As Stream
+        If checkInstance() IsNot Nothing Then Return
         Try
-            request = System.Net.WebRequest.Create("http://www.downloads.example:60060/api/download")
+            request = System.Net.WebRequest.Create(Constant.WEBAPI_DOWNLOAD)
             request.Credentials = CredentialCache.DefaultCredentials
             response = request.GetResponse()
             stream = response.GetResponseStream()

@@ -27,8 +27,10 @@ Public Class dlgDownload
     Private Sub BackgroundWorker1_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         If e.Cancelled = True Then
             DialogResult = Windows.Forms.DialogResult.Cancel
-        Else
+        ElseIf e.Result = True Then
             DialogResult = Windows.Forms.DialogResult.OK
+        Else
+            DialogResult = Windows.Forms.DialogResult.Retry
         End If
         Close()
     End Sub
@@ -44,9 +46,8 @@ Public Class dlgDownload
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        If WebData.DownloadPackage(Me.BackgroundWorker1) = False Then
-            DialogResult = Windows.Forms.DialogResult.Cancel
-        End If
+        e.Result = WebData.DownloadPackage(Me.BackgroundWorker1)
+        e.Cancel = Me.BackgroundWorker1.CancellationPending
     End Sub
 
 End Class
