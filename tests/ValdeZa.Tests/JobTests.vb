@@ -50,10 +50,11 @@ Public Class JobTests
                 Next
             End Sub
         walk(form)
-        If form.GetType().Assembly Is GetType(Program).Assembly Then Return String.Join(vbLf, texts)
-        For Each field As FieldInfo In form.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
-            If field.FieldType Is GetType(String) Then texts.Add(field.GetValue(form))
-        Next
+        If form.GetType().Assembly IsNot GetType(Program).Assembly Then
+            For Each field As FieldInfo In form.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+                If field.FieldType Is GetType(String) Then texts.Add(field.GetValue(form))
+            Next
+        End If
         Return String.Join(vbLf, texts)
     End Function
 
@@ -97,9 +98,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub RefusedAnswersShowTheirMessageAndDownloadNothing()
-        Dim unreachable As List(Of String) = RunMain()
-        Assert.Single(unreachable)
-        Assert.DoesNotContain("No download file.", unreachable(0))
+        Assert.DoesNotContain("No download file.", Assert.Single(RunMain()))
         WithServer(Sub() Assert.Contains("No download file.", Assert.Single(RunMain())))
         WithServer(Sub()
                        Dim seen As List(Of String) = RunMain()
