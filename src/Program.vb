@@ -10,8 +10,8 @@ Public Class Program
         AddHandler Thread.GetDomain.UnhandledException, AddressOf Application_UnhandledException
 
         Dim request As WebRequest
-        Dim response As WebResponse
-        Dim reader As StreamReader
+        Dim response As WebResponse = Nothing
+        Dim reader As StreamReader = Nothing
         Dim contentString As String
         Dim contents() As String
         Dim stream As Stream
@@ -23,11 +23,12 @@ Public Class Program
             stream = response.GetResponseStream()
             reader = New StreamReader(stream)
             contentString = reader.ReadToEnd()
-            reader.Close()
-            response.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             Return
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If response IsNot Nothing Then response.Close()
         End Try
         If String.IsNullOrEmpty(contentString) Then
             MessageBox.Show("No download file.")
@@ -64,7 +65,7 @@ Public Class Program
         Dim currentInstance As Process
         processes = Process.GetProcessesByName(currentProcess.ProcessName)
         For Each currentInstance In processes
-            If currentInstance.SessionId = currentProcess.SessionId AndAlso currentInstance.Id <> currentProcess.Id AndAlso Assembly.GetExecutingAssembly.Location = currentProcess.MainModule.FileName Then
+            If currentInstance.SessionId = currentProcess.SessionId AndAlso currentInstance.Id <> currentProcess.Id AndAlso Assembly.GetExecutingAssembly.Location = currentInstance.MainModule.FileName Then
                 Return currentInstance
             End If
         Next

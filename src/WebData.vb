@@ -32,11 +32,12 @@ Public Class WebData
 #Region "Public Methods"
 
     Public Shared Function DownloadPackage(Optional ByVal worker As BackgroundWorker = Nothing) As Boolean
+        Dim response As WebResponse = Nothing
+        Dim fs As FileStream = Nothing
         Try
             Dim args As New ByteArgs
             Dim packagebytes() As Byte = New Byte(0) {}
             Dim downBuffer() As Byte = New Byte(1024) {}
-            Dim response As WebResponse
             Dim stream As Stream
             Dim fileLength As Integer
             Dim read As Integer
@@ -50,6 +51,7 @@ Public Class WebData
             If Not IsNothing(worker) Then worker.ReportProgress(0, args)
             Dim ms As MemoryStream = New MemoryStream()
             While (True)
+                If Not IsNothing(worker) AndAlso worker.CancellationPending Then Return False
                 read = stream.Read(downBuffer, 0, downBuffer.Length)
                 If read = 0 Then
                     args.Downloaded = fileLength
@@ -60,19 +62,22 @@ Public Class WebData
                 ms.Write(downBuffer, 0, read)
                 args.Downloaded += read
                 RaiseEvent BytesDownloaded(args)
-                If Not IsNothing(worker) Then worker.ReportProgress(args.Downloaded / args.Total * 100, args)
+                If Not IsNothing(worker) Then worker.ReportProgress(If(args.Total > 0, args.Downloaded / args.Total * 100, 0), args)
             End While
             packagebytes = ms.ToArray()
             stream.Close()
             ms.Close()
 
             DownloadPath = Application.StartupPath & "\" & _ExeFile
-            Dim fs As New FileStream(DownloadPath, FileMode.Create)
+            fs = New FileStream(DownloadPath, FileMode.Create)
             fs.Write(packagebytes, 0, packagebytes.Length)
             fs.Close()
             Return True
         Catch ex As Exception
             Return False
+        Finally
+            If Not IsNothing(fs) Then fs.Close()
+            If Not IsNothing(response) Then response.Close()
         End Try
     End Function
 

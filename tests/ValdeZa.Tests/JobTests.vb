@@ -139,7 +139,9 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub CancelClosesTheDownloadDialogAndStartsNothing()
+    Public Sub CancelStopsTheDownloadSavingAndStartingNothing()
+        Dim saved As String = Path.Combine(Application.StartupPath, "cancel.exe")
+        IO.File.Delete(saved)
         Dim shown As String = Nothing
         Dim press As BytesDownloadedEventHandler =
             Sub(e)
@@ -149,14 +151,15 @@ Public Class JobTests
                                   shown = Said(dialog)
                                   dialog.CancelButton.PerformClick()
                               End Sub)
-                Throw New OperationCanceledException() ' ends the download here, so that it saves nothing
             End Sub
         AddHandler WebData.BytesDownloaded, press
         Try
             WithServer(Sub() Assert.Empty(RunMain()), Package("cancel.zip", 100000), "2.0")
             Assert.Contains("2.0", shown)
+            Assert.False(IO.File.Exists(saved))
         Finally
             RemoveHandler WebData.BytesDownloaded, press
+            IO.File.Delete(saved)
         End Try
     End Sub
 
