@@ -36,7 +36,7 @@ Public Class WebData
         Dim fs As FileStream = Nothing
         Try
             Dim args As New ByteArgs
-            Dim packagebytes() As Byte = New Byte(0) {}
+            Dim packagebytes() As Byte
             Dim downBuffer() As Byte = New Byte(1024) {}
             Dim stream As Stream
             Dim fileLength As Integer
