@@ -17,7 +17,7 @@ Public Class JobTests
             For i As Integer = 1 To 100
                 Try
                     Using client As New WebClient()
-                        client.DownloadString(Site & "api/download")
+                        client.DownloadString(Constant.WEBAPI_DOWNLOAD)
                     End Using
                     Exit For
                 Catch ex As WebException
